@@ -12,4 +12,9 @@ Partial Public Class MvcApplication
 
     End Sub
 
+    Shared Sub RegisterRoutes(ByVal routes As RouteCollection)
+        routes.IgnoreRoute("{resource}.axd/{*pathInfo}")
+        routes.MapRoute("Default", "{controller}/{action}/{id}", New With {.controller = "Home", .action = "Index", .id = UrlParameter.Optional})
+    End Sub
+
 End Class
