@@ -273,7 +273,7 @@ Public Class AccountController
     ''' メッセージボックス画面
     ''' </summary>
     Function MessageBox() As ActionResult
-        Me.ViewData("MessagaBoxTitle") = Session.Item("MessageBoxTitle")
+        Me.ViewData("MessageBoxTitle") = Session.Item("MessageBoxTitle")
         Me.ViewData("MessageBoxMessage") = Session.Item("MessageBoxMessage")
 
         Return View()

@@ -552,7 +552,7 @@ Public Class UserController
     ' メッセージボックス
     ' GET: /User/MessageBox
     Function MessageBox() As ActionResult
-        ViewData("MessagaBoxTitle") = Session("MessageBoxTitle")
+        ViewData("MessageBoxTitle") = Session("MessageBoxTitle")
         ViewData("MessageBoxMessage") = Session("MessageBoxMessage")
         Return View()
     End Function
