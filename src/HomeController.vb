@@ -1162,7 +1162,7 @@ Public Class HomeController
             edit_room.RoomName = collection("room")
             edit_room.Comment = collection("comment")
             edit_room.BuildingID = CInt(collection("building"))
-            edit_room.BuildingName = table2.t2.BUILDING_NAME
+            edit_room.BuildingName = db.GetTable(Of Building).First(Function(b) b.SEQ_ID = edit_room.BuildingID).BUILDING_NAME
             edit_room.StartTime = collection("start_time")
             edit_room.EndTime = collection("end_time")
             edit_room.Disabled = Request.Form.GetValues("disabled")(0)
