@@ -468,6 +468,7 @@ Class TdsSession
     Private Sub TransactionRequest(m As Byte())
         Dim r = Body(m)
         Dim request = r.ReadUInt16()
+        If Trace Then Console.WriteLine("transaction request " & request)
         Dim w As New TokenWriter
         Dim descriptor = BitConverter.GetBytes(TransactionId)
         Select Case request
