@@ -58,10 +58,9 @@ Public Class AccountTests
     Public Sub WrongPasswordsLockTheOperatorAtTheSetCount()
         Dim site As New Site
         Dim id = CreateOperator("Secret12")
-        For i = 1 To 4
+        For i = 1 To 5
             Assert.Contains("ログインに失敗しました", LogOn(site, id, "Wrong12"))
         Next
-        Assert.Contains("ログインに失敗しました", LogOn(site, id, "Wrong12"))
         Assert.Contains("オペレータ(" & id & ")はロックされています", LogOn(site, id, "Secret12"))
         Assert.Equal("/Account/LogOn", site.Path)
     End Sub
