@@ -134,7 +134,7 @@ Public Class HomeController
             ViewData("reserve_date_value") = reservation_data.ReserveDate
         End If
 
-        Return View()
+        Return View("ReservationRoom")
     End Function
 
     ''' <summary>

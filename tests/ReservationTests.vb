@@ -70,7 +70,16 @@ Public Class ReservationTests
 
     <Fact>
     Public Sub AnOverlappingReservationIsRefusedAndAnAdjoiningOneAccepted()
+        Dim other As New Site
+        Assert.Contains("会議室予約確認", other.Post("/Home/ReservationRoom", "building", Buildings(0), "room", RoomA, "person", "高橋次郎",
+                                                 "reserve_date", Day, "reserve_time_start", "1000", "reserve_time_end", "1100", "button", "確認"))
         ReserveAndSave(RoomA, "山田太郎", "1000", "1100")
+        Dim form = other.Post("/Home/ReservationRoomConfirm", "button", "保存")
+        Assert.Contains("指定の時間帯は予約済みです", form)
+        Assert.Contains("value=""高橋次郎""", form)
+        Assert.Contains("value=""" & Day & """", form)
+        Assert.Contains("<option selected=""selected"" value=""1000"">10:00</option>", form)
+        Assert.Single(Regex.Matches(Site.Open("/Home/EditReservation/" & RoomA & "?d=20270115"), "<td>10:00-11:00"))
         Assert.Contains("指定の時間帯は予約済みです", Reserve(RoomA, "鈴木一郎", "1030", "1130"))
         Assert.Contains("指定の時間帯は予約済みです", Reserve(RoomA, "鈴木一郎", "0900", "1030"))
         ReserveAndSave(RoomA, "鈴木一郎", "1100", "1200")
