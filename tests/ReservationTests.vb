@@ -17,8 +17,9 @@ Public Class ReservationTests
         RoomB = RoomTests.RoomId(Site, Buildings(0), "会議室B")
     End Sub
 
-    Private Function Reserve(room As String, person As String, start As String, [end] As String, Optional day As String = Day) As String
-        Return Site.Post("/Home/ReservationRoom", "building", Buildings(0), "room", room, "person", person,
+    Private Function Reserve(room As String, person As String, start As String, [end] As String, Optional day As String = Day,
+                             Optional browser As Site = Nothing) As String
+        Return If(browser, Site).Post("/Home/ReservationRoom", "building", Buildings(0), "room", room, "person", person,
                          "reserve_date", day, "reserve_time_start", start, "reserve_time_end", [end], "button", "確認")
     End Function
 
@@ -71,8 +72,7 @@ Public Class ReservationTests
     <Fact>
     Public Sub AnOverlappingReservationIsRefusedAndAnAdjoiningOneAccepted()
         Dim other As New Site
-        Assert.Contains("会議室予約確認", other.Post("/Home/ReservationRoom", "building", Buildings(0), "room", RoomA, "person", "高橋次郎",
-                                                 "reserve_date", Day, "reserve_time_start", "1000", "reserve_time_end", "1100", "button", "確認"))
+        Assert.Contains("会議室予約確認", Reserve(RoomA, "高橋次郎", "1000", "1100", browser:=other))
         ReserveAndSave(RoomA, "山田太郎", "1000", "1100")
         Dim form = other.Post("/Home/ReservationRoomConfirm", "button", "保存")
         Assert.Contains("指定の時間帯は予約済みです", form)
