@@ -76,6 +76,7 @@ Public Class ReservationTests
         ReserveAndSave(RoomA, "山田太郎", "1000", "1100")
         Dim form = other.Post("/Home/ReservationRoomConfirm", "button", "保存")
         Assert.Contains("指定の時間帯は予約済みです", form)
+        Assert.Contains("action=""/Home/ReservationRoom""", form)
         Assert.Contains("value=""高橋次郎""", form)
         Assert.Contains("value=""" & Day & """", form)
         Assert.Contains("<option selected=""selected"" value=""1000"">10:00</option>", form)

@@ -2,7 +2,7 @@
 <asp:Content ID="Title" ContentPlaceHolderID="TitleContent" runat="server">会議室予約</asp:Content>
 <asp:Content ID="Main" ContentPlaceHolderID="MainContent" runat="server">
 <h2>会議室予約</h2>
-<% Using Html.BeginForm()%>
+<% Using Html.BeginForm("ReservationRoom", "Home")%>
 <%: Html.ValidationSummary() %>
 <input type="hidden" id="hdPostBack" name="hdPostBack" value="" />
 <p>ビル <%: Html.DropDownList("building", Nothing, New With {.onchange = "document.getElementById('hdPostBack').value='building';this.form.submit();"})%></p>
