@@ -183,8 +183,26 @@ Public Class AccountController
                 Dim encrypted_password As String = Crypt.EncryptSHA256(collection("old_password"))
                 Dim used_users As IQueryable(Of MstUser) = dc.GetTable(Of MstUser)().Where(Function(t) t.OPERATOR_ID = collection("operator_id") AndAlso t.ENCRYPTED_PASSWORD = encrypted_password)
 
-                If used_users.Count() = 0 Then
+                'ロックと無効化フラグのチェック
+                Dim locked As Boolean = False
+                Dim disabled As Boolean = False
+                dc.checkUserLock(locked, collection("operator_id"))
+                dc.checkUserDisabled(disabled, collection("operator_id"))
+                If locked = True Then
+                    ModelState.AddModelError("", "オペレータ(" + collection("operator_id") + ")はロックされています。管理者までご連絡ください")
+                ElseIf disabled = True Then
+                    ModelState.AddModelError("", "オペレータ(" + collection("operator_id") + ")は無効化されています。管理者までご連絡ください")
+                ElseIf used_users.Count() = 0 Then
                     ModelState.AddModelError("", "オペレータIDまたは旧パスワードが間違っています")
+
+                    'パスワード失敗回数をインクリメントし、規定値に達している場合はロックフラグを'True'にする
+                    Dim mst_user As MstUser = dc.GetTable(Of MstUser)().Where(Function(u) u.OPERATOR_ID = collection("operator_id")).FirstOrDefault()
+                    If mst_user IsNot Nothing Then
+                        dc.incrementFailedCount(collection("operator_id"))
+                        If mst_user.FAILED_COUNT >= CInt(Util.GetAppSetting("PasswordFailedCount")) - 1 Then
+                            dc.updateUserLock(collection("operator_id"), True)
+                        End If
+                    End If
                 End If
             End If
 

@@ -67,9 +67,9 @@ Public Class HomeController
                                           }
         Dim room_first As Room
         If reservation_data Is Nothing Then
-            room_first = room_table.Room.First             '先頭の部屋を取り出す
+            room_first = If(room_table.Room.FirstOrDefault, New Room)             '先頭の部屋を取り出す（部屋がない場合は空の部屋）
         Else
-            room_first = room_table.Room.Where(Function(t) t.SEQ_ID = reservation_data.Room).First   '選択された部屋を取り出す
+            room_first = If(room_table.Room.Where(Function(t) t.SEQ_ID = reservation_data.Room).FirstOrDefault, New Room)   '選択された部屋を取り出す
         End If
 
         For Each obj In room_table.Room
@@ -174,6 +174,8 @@ Public Class HomeController
             End If
             If IsDate(reservation_data.ReserveDate) = False Then
                 ModelState.AddModelError("", "予約日付が無効です")
+            Else
+                reservation_data.ReserveDate = CDate(reservation_data.ReserveDate).ToString("yyyy/MM/dd")   '日付の書式をそろえる
             End If
             If reservation_data.ReserveStartTime >= reservation_data.ReserveEndTime Then
                 ModelState.AddModelError("", "予約時間が無効です")
@@ -256,7 +258,7 @@ Public Class HomeController
                                                 }
             Dim room_first As Room
             If collection("hdPostBack") = "building" Then                                    'ビルを変更された場合
-                room_first = room_table.Room.OrderBy(Function(t) t.SEQ_ID).First                 '部屋は先頭のレコードを使用
+                room_first = If(room_table.Room.OrderBy(Function(t) t.SEQ_ID).FirstOrDefault, New Room)                 '部屋は先頭のレコードを使用（部屋がない場合は空の部屋）
             ElseIf collection("hdPostBack") = "room" Then                                 '部屋を変更された場合
                 room_first = db.GetTable(Of Room).Where(Function(t) t.SEQ_ID = CDbl(collection("room"))).First
             Else
@@ -506,6 +508,7 @@ Public Class HomeController
         '入力エラーある場合は処理を戻す
         If ModelState.IsValid = False Then Return View()
 
+        collection("reserve_date") = CDate(collection("reserve_date")).ToString("yyyy/MM/dd")   '日付の書式をそろえる
 
         '選択されたビルの部屋一覧
         Dim room_table = (From t As Room In db.GetTable(Of Room) _
@@ -689,7 +692,7 @@ Public Class HomeController
 
         'ビル情報の取得
         Dim edit_building As EditBuilding = TryCast(Session("EditBuilding"), EditBuilding)
-        If edit_building Is Nothing Then
+        If edit_building Is Nothing OrElse edit_building.SeqID <> CDbl(seq_id) Then
             'ビル情報の存在チェック
             Dim table = (From t As Building In db.GetTable(Of Building) _
                                Where CDbl(t.SEQ_ID) = CDbl(seq_id)).Count
@@ -1056,7 +1059,7 @@ Public Class HomeController
         Dim con As String = Util.GetConnectionString()
         Dim db As New MeetingRoomDBDataContext(con)
         Dim edit_room As EditRoom = TryCast(Session("EditRoom"), EditRoom)
-        If edit_room Is Nothing Then
+        If edit_room Is Nothing OrElse edit_room.SeqID <> CDbl(seq_id) Then
             '会議室情報の存在チェック
             Dim room_table As IQueryable(Of Room) = (From t As Room In db.GetTable(Of Room) _
                                Where CDbl(t.SEQ_ID) = CDbl(seq_id))

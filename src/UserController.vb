@@ -38,7 +38,9 @@ Public Class UserController
             ' 画面に渡すデータをデータベースから取得
             Dim data As New DBModelMstUser
             Dim page As Integer = If(Session("user_page"), 0)
-            If collection("button") = "前頁" Then
+            If collection("button") = "検索" Then
+                page = 0
+            ElseIf collection("button") = "前頁" Then
                 page = page - 1
             ElseIf collection("button") = "次頁" Then
                 page = page + 1
@@ -106,12 +108,13 @@ Public Class UserController
         Dim constr As String = Util.GetConnectionString()
         Dim db As New MeetingRoomDBDataContext(constr)
 
-        If EditUserData Is Nothing Then
+        If EditUserData Is Nothing OrElse EditUserData.OPERATOR_ID <> id Then
             ' ユーザーマスタをデータベースから取得
             Dim user As MstUser
             user = (From r In db.GetTable(Of MstUser)() _
                Where r.OPERATOR_ID = id _
-               Select r).First()
+               Select r).FirstOrDefault()
+            If user Is Nothing Then Return RedirectToAction("Maintenance", "Home")
 
             EditUserData = New EditUserData
             EditUserData.OPERATOR_ID = user.OPERATOR_ID

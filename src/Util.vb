@@ -28,7 +28,7 @@ Public Class Util
         ' A non-empty value in the diffConfig section for the environment wins over appSettings.
         ' An empty or absent one falls back to appSettings.
         Dim h As System.Collections.Hashtable = TryCast(ConfigurationManager.GetSection("diffConfig/" & env), System.Collections.Hashtable)
-        value = h(Key)
+        If h IsNot Nothing Then value = h(Key)
 
         If value <> "" Then
             HttpContext.Current.Session("Label" & Key) = value
@@ -77,13 +77,14 @@ Public Class Util
     Public Shared Function getRegValue(ByVal RegKeyPath As String, ByVal Value As String) As String
 
         ' Opened read-only under HKLM. A missing key or a missing value both give "".
-        Dim rk As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey(RegKeyPath, False)
+        Using rk As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey(RegKeyPath, False)
 
-        If rk Is Nothing Then
-            Return ""
-        Else
-            Return rk.GetValue(Value, "").ToString()
-        End If
+            If rk Is Nothing Then
+                Return ""
+            Else
+                Return rk.GetValue(Value, "").ToString()
+            End If
+        End Using
     End Function
 
     ''' <summary>
@@ -213,7 +214,7 @@ Public Class Util
 
     Public Shared Function IsKatakana(ByVal value As String) As Boolean
         ' The plus needs at least one character, so "" fails.
-        Dim reg As New System.Text.RegularExpressions.Regex("^[ァ-ヶ|ー]+$")
+        Dim reg As New System.Text.RegularExpressions.Regex("^[ァ-ヶー]+$")
         Return reg.IsMatch(value)
     End Function
 
@@ -260,7 +261,7 @@ Public Class Util
 
         ' Requires 6 to 20 characters plus at least one digit, one lowercase and one uppercase
         ' letter. "abc123" fails, and "Abc123" passes.
-        Dim reg6to20 As New Regex("^[a-z|A-Z|0-9]{6,20}$")
+        Dim reg6to20 As New Regex("^[a-zA-Z0-9]{6,20}$")
         Dim reg0to9 As New Regex("[0-9]")
         Dim rega_z As New Regex("[a-z]")
         Dim regUpperA_Z As New Regex("[A-Z]")

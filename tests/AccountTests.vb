@@ -66,6 +66,19 @@ Public Class AccountTests
     End Sub
 
     <Fact>
+    Public Sub WrongOldPasswordsAtPasswordChangeLockTheOperatorToo()
+        Dim site As New Site
+        Dim id = CreateOperator("Secret12")
+        Dim change = Function(old As String) site.Post("/Account/PasswordChange",
+            "operator_id", id, "old_password", old, "new_password", "Better34", "new_password2", "Better34", "button", "確認")
+        For i = 1 To 5
+            Assert.Contains("オペレータIDまたは旧パスワードが間違っています", change("Wrong12"))
+        Next
+        Assert.Contains("オペレータ(" & id & ")はロックされています", change("Secret12"))
+        Assert.Contains("オペレータ(" & id & ")はロックされています", LogOn(site, id, "Secret12"))
+    End Sub
+
+    <Fact>
     Public Sub ASuccessfulLogOnResetsTheFailedCount()
         Dim site As New Site
         Dim id = CreateOperator("Secret12")
@@ -84,6 +97,8 @@ Public Class AccountTests
         Dim site As New Site
         Dim id = CreateOperator("Secret12", disabled:=True)
         Assert.Contains("オペレータ(" & id & ")は無効化されています", LogOn(site, id, "Secret12"))
+        Assert.Contains("オペレータ(" & id & ")は無効化されています", site.Post("/Account/PasswordChange", "operator_id", id,
+            "old_password", "Secret12", "new_password", "Better34", "new_password2", "Better34", "button", "確認"))
     End Sub
 
     <Fact>

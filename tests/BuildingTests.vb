@@ -29,11 +29,13 @@ Public Class BuildingTests
     <Fact>
     Public Sub EditingRenamesAndDisablesABuilding()
         Dim site As New Site
-        Dim name = Site.Unique("旧館"), renamed = Site.Unique("新館")
+        Dim name = Site.Unique("旧館"), renamed = Site.Unique("新館"), other = Site.Unique("別館")
         AddBuilding(site, name)
+        AddBuilding(site, other)
         Dim id = BuildingId(site, name)
         Assert.Contains("value=""" & name & """", site.Open("/Home/EditBuilding/" & id))
         Assert.Contains("ビルの編集確認", site.Post("/Home/EditBuilding/" & id, "building", renamed, "disabled", "true", "disabled", "false", "button", "確認"))
+        Assert.Contains("value=""" & other & """", site.Open("/Home/EditBuilding/" & BuildingId(site, other)))
         Assert.Contains("ビルの更新が終了しました", site.Post("/Home/EditBuildingConfirm", "button", "保存"))
         Dim list = site.Post("/Home/ListBuilding", "button", "検索")
         Assert.DoesNotContain(">" & name & "<", list)

@@ -29,8 +29,8 @@ Public Class ReservationTests
     End Sub
 
     ''' <summary>The marked half-hour slots of each room in the status grid of the first building.</summary>
-    Private Function Grid() As Dictionary(Of String, String)
-        Dim html = Site.Post("/Home/ReservationConfirm", "building", Buildings(0), "reserve_date", Day, "button", "表示")
+    Private Function Grid(Optional day As String = Day) As Dictionary(Of String, String)
+        Dim html = Site.Post("/Home/ReservationConfirm", "building", Buildings(0), "reserve_date", day, "button", "表示")
         Dim rows As New Dictionary(Of String, String)
         For Each row As Match In Regex.Matches(html, "<tr>\s*<td>(?:<a [^>]*>)?(会議室\w)(.*?)</tr>", RegexOptions.Singleline)
             rows(row.Groups(1).Value) = String.Join(",", Regex.Matches(row.Groups(2).Value, "slot-(\d{4})"">■").Select(Function(m) m.Groups(1).Value))
@@ -47,6 +47,11 @@ Public Class ReservationTests
         Assert.Contains("<option value=""1000"">10:00</option>", html)
         Assert.DoesNotContain(">09:30</option>", html)
         Assert.Contains("<option value=""1600"">16:00</option>", html)
+        Dim empty = Site.Unique("空館")
+        BuildingTests.AddBuilding(Site, empty)
+        Dim emptyId = BuildingTests.BuildingId(Site, empty)
+        Assert.Contains(">" & empty & "</option>", Site.Post("/Home/ReservationRoom", "building", emptyId, "room", RoomA, "hdPostBack", "building", "person", "", "reserve_date", ""))
+        Assert.Contains("予約時間が無効です", Site.Post("/Home/ReservationRoom", "building", emptyId, "person", "山田", "reserve_date", Day, "button", "確認"))
     End Sub
 
     <Fact>
@@ -67,6 +72,7 @@ Public Class ReservationTests
         Dim rows = Grid()
         Assert.Equal("1000,1030", rows("会議室A"))
         Assert.Equal("1300,1330,1400", rows("会議室B"))
+        Assert.Equal("1000,1030", Grid("2027-1-15")("会議室A"))
     End Sub
 
     <Fact>
@@ -83,6 +89,7 @@ Public Class ReservationTests
         Assert.Single(Regex.Matches(Site.Open("/Home/EditReservation/" & RoomA & "?d=20270115"), "<td>10:00-11:00"))
         Assert.Contains("指定の時間帯は予約済みです", Reserve(RoomA, "鈴木一郎", "1030", "1130"))
         Assert.Contains("指定の時間帯は予約済みです", Reserve(RoomA, "鈴木一郎", "0900", "1030"))
+        Assert.Contains("指定の時間帯は予約済みです", Reserve(RoomA, "鈴木一郎", "1030", "1130", "2027/1/15"))
         ReserveAndSave(RoomA, "鈴木一郎", "1100", "1200")
         Assert.Equal("1000,1030,1100,1130", Grid()("会議室A"))
     End Sub

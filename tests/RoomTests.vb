@@ -40,10 +40,12 @@ Public Class RoomTests
         Dim site As New Site
         Dim buildings = TwoBuildings(site)
         AddRoom(site, "小会議室", buildings(0), "0900", "1800", "")
+        AddRoom(site, "応接室", buildings(0), "0900", "1800", "")
         Dim id = RoomId(site, buildings(0), "小会議室")
         Assert.Contains("value=""小会議室""", site.Open("/Home/EditRoom/" & id))
         Dim confirm = site.Post("/Home/EditRoom/" & id, "room", "大会議室", "comment", "二十名", "building", buildings(1),
                                 "start_time", "0800", "end_time", "2000", "disabled", "false", "button", "確認")
+        Assert.Contains("value=""応接室""", site.Open("/Home/EditRoom/" & RoomId(site, buildings(0), "応接室")))
         Assert.Contains("08:00-20:00", confirm)
         Assert.Contains("西館", confirm)
         Assert.Contains("会議室の更新が完了しました", site.Post("/Home/EditRoomConfirm", "button", "保存"))

@@ -59,6 +59,8 @@ Public Class UserTests
         Assert.Equal("11,12", ids(page2))
         Assert.DoesNotContain("value=""次頁""", page2)
         Assert.Equal("01,02,03,04,05,06,07,08,09,10", ids(Search(prefix.Substring(2), "前頁")))
+        Search(prefix.Substring(2), "次頁")
+        Assert.Equal("10,11,12", ids(Search(prefix & "1")))
     End Sub
 
     <Fact>
@@ -72,6 +74,8 @@ Public Class UserTests
                    End Sub
         Assert.Contains("value=""担当" & renamed & """", Site.Open("/User/EditUser/" & renamed))
         Assert.Contains("オペレータ名は必須項目です", Site.Post("/User/EditUser/" & renamed, "operator_name", "", "disabled", "false", "lock", "false", "button", "確認"))
+        Site.Post("/User/EditUser/" & renamed, "operator_name", "x", "disabled", "false", "lock", "false", "button", "確認")
+        Assert.Contains("value=""担当" & locked & """", Site.Open("/User/EditUser/" & locked))
         Site.Post("/User/EditUser/" & renamed, "operator_name", "x", "disabled", "false", "lock", "false", "button", "戻る")
         edit(renamed, "改名後", {"disabled", "true", "disabled", "false", "lock", "false"})
         edit(locked, "担当" & locked, {"disabled", "false", "lock", "false"})
