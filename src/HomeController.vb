@@ -1154,7 +1154,6 @@ Public Class HomeController
                         Where CDbl(t.SEQ_ID) = CDbl(seq_id)
             Dim table_count = table.Count
             If table_count = 0 Then Return RedirectToAction("Maintenance", "Home")
-            Dim table2 = table.Select(Function(t) t).First
 
             collection("room") = collection("room").Trim()
             collection("comment") = collection("comment").Trim()

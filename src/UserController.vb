@@ -121,8 +121,6 @@ Public Class UserController
             EditUserData.OPERATOR_NAME = user.OPERATOR_NAME
             EditUserData.DISABLED = user.DISABLED
             EditUserData.LOCK = user.LOCK
-
-            Dim data_room As New List(Of SelectListItem)
         End If
 
         ' 画面に渡す値を設定
@@ -155,7 +153,6 @@ Public Class UserController
         Dim data As New EditUserData
         data.OPERATOR_ID = id
         data.OPERATOR_NAME = collection("operator_name")
-        Dim dic As New Hashtable
 
         data.DISABLED = Request.Form.GetValues("disabled")(0)
         data.LOCK = Request.Form.GetValues("lock")(0)
@@ -196,8 +193,6 @@ Public Class UserController
         If EditUserData Is Nothing Then
             Return RedirectToAction("Maintenance", "Home")
         End If
-
-        Dim reason As String = ""
 
         ' 画面に渡す値を設定
         ViewData("operator_id") = EditUserData.OPERATOR_ID
@@ -295,7 +290,6 @@ Public Class UserController
         ViewData("operator_name_value") = collection("operator_name")
 
         ' エラーチェック
-        Dim dic As New Hashtable
 
         ' データベース操作オブジェクト生成
         Dim constr As String = Util.GetConnectionString()
@@ -369,7 +363,6 @@ Public Class UserController
         If NewUserData Is Nothing Then
             Return RedirectToAction("Maintenance", "Home")
         End If
-        Dim reason As String = ""
 
         ViewData("operator_id") = NewUserData.OPERATOR_ID
         ViewData("operator_name") = NewUserData.OPERATOR_NAME
@@ -455,8 +448,6 @@ Public Class UserController
 
         If collection("button") = "確認" Then
             ' 入力値チェック
-            collection("password") = collection("password")
-
             If collection("password") = "" Then
                 ModelState.AddModelError("", "パスワードは必須項目です")
             Else
